@@ -1,5 +1,7 @@
 Module Module1_Read_Write
     Public MIMACLEAR As Boolean = False
+    ' The radio's memory, indexed (row, byte).
+    Public ReadData(33, 16) As Byte
 
     ''' <summary>
     ''' Gives two upper-case hex digits for a byte, e.g. 10 gives "0A" and 255 gives "FF".
@@ -10,6 +12,20 @@ Module Module1_Read_Write
         Else
             NUMtoHEX = Replace(Hex(num), " ", "")
         End If
+    End Function
+
+    ''' <summary>
+    ''' Gives the three octal digits of a DCS code, e.g. 19 gives "023".
+    ''' </summary>
+    Function TenToEight(ByVal num As Integer) As String
+        TenToEight = Right("00" & Oct(num), 3)
+    End Function
+
+    ''' <summary>
+    ''' Gives the byte kept for one password character: a digit gives its value, 0 to 9.
+    ''' </summary>
+    Function MCodeWRITE(ByVal c As String) As Byte
+        MCodeWRITE = Val(c)
     End Function
 
     Public Sub ReadToLoad()
@@ -52,7 +68,7 @@ Module Module1_Read_Write
                 End If
                 Form1.DGV(1, i).Value = Format((Val(CH) / 100000), "000.00000")
             Else
-                If CH = "FFFFFFFF" Then Form1.DGV(1, i).Value = Nothing : GoTo X
+                If CH = "02FFFFFF" Then Form1.DGV(1, i).Value = Nothing : GoTo X
                 Dim res As Single = CDbl("&H" + CH) / 100000
                 If res >= Module1_Setting.RXFQMin And res <= Module1_Setting.RXFQMax Then
                 Else

@@ -27,6 +27,8 @@ Module Module1_PrintSet
     Public Declare Function GetWindowRect Lib "user32" (ByVal hwnd As Integer, ByRef lpRect As RECT) As Integer
     Public Const WH_CBT As Integer = 5
     Public hHook As Integer
+    ' Held here so that the callback is not collected while the hook is installed.
+    Private HookProc As WinProc1 = AddressOf WinProc2
     Delegate Function WinProc1(ByVal lMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     ''' <summary>
     ''' Hook callback set by MsgboxCH. On the first window activation it centres that window over
@@ -75,7 +77,7 @@ Module Module1_PrintSet
 
         ' The hook covers this thread only, so the MsgBox below is what reaches WinProc2.
         ' HCBT_ACTIVATE has the same value, 5, as WH_CBT.
-        hHook = SetWindowsHookEx(HCBT_ACTIVATE, AddressOf WinProc2, display, tid)
+        hHook = SetWindowsHookEx(HCBT_ACTIVATE, HookProc, display, tid)
 
         MsgboxCH = MsgBox(A, B)
 

@@ -47,9 +47,8 @@ Module Module1_PrintSet
 
         End With
 
-        ' Code 5 is HCBT_ACTIVATE. Any other code returns 0 without moving anything, and the hook
-        ' stays installed.
-        If lMsg <> 5 Then Exit Function
+        ' Any other code returns 0 without moving anything, and the hook stays installed.
+        If lMsg <> HCBT_ACTIVATE Then Exit Function
 
         GetWindowRect(Form1.Handle.ToInt32(), WIN_CENTER)
         GetWindowRect(wParam, A_W_RECT)
@@ -76,8 +75,7 @@ Module Module1_PrintSet
         tid = GetCurrentThreadId()
 
         ' The hook covers this thread only, so the MsgBox below is what reaches WinProc2.
-        ' HCBT_ACTIVATE has the same value, 5, as WH_CBT.
-        hHook = SetWindowsHookEx(HCBT_ACTIVATE, HookProc, display, tid)
+        hHook = SetWindowsHookEx(WH_CBT, HookProc, display, tid)
 
         MsgboxCH = MsgBox(A, B)
 

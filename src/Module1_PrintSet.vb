@@ -14,7 +14,7 @@ Module Module1_PrintSet
     Public Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer) As Integer
     Public Declare Function GetCurrentThreadId Lib "kernel32" () As Integer
     Public Const HCBT_ACTIVATE As Integer = 5
-    Public Declare Function SetWindowsHookEx Lib "user32" Alias "SetWindowsHookExA" (ByVal idHook As Integer, ByVal lpfn As WinProc1, ByVal hmod As Integer, ByVal dwThreadId As Integer) As Integer
+    Public Declare Function SetWindowsHookEx Lib "user32" Alias "SetWindowsHookExA" (ByVal idHook As Integer, ByVal lpfn As HookCallback, ByVal hmod As Integer, ByVal dwThreadId As Integer) As Integer
     Public Declare Function SetWindowPos Lib "user32" (ByVal hwnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
 
     Public Structure RECT
@@ -28,13 +28,13 @@ Module Module1_PrintSet
     Public Const WH_CBT As Integer = 5
     Public hHook As Integer
     ' Held here so that the callback is not collected while the hook is installed.
-    Private HookProc As WinProc1 = AddressOf WinProc2
-    Delegate Function WinProc1(ByVal lMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private HookProc As HookCallback = AddressOf CenterOnForm1
+    Delegate Function HookCallback(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     ''' <summary>
     ''' Hook callback set by MsgboxCH. On the first window activation it centres that window over
     ''' Form1 and removes the hook.
     ''' </summary>
-    Function WinProc2(ByVal lMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Function CenterOnForm1(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
         Dim WIN_CENTER As RECT, A_W_RECT As RECT
         Dim lReturn As Integer, W_POS_X As Integer, W_POS_Y As Integer
 
@@ -48,7 +48,7 @@ Module Module1_PrintSet
         End With
 
         ' Any other code returns 0 without moving anything, and the hook stays installed.
-        If lMsg <> HCBT_ACTIVATE Then Exit Function
+        If nCode <> HCBT_ACTIVATE Then Exit Function
 
         GetWindowRect(Form1.Handle.ToInt32(), WIN_CENTER)
         GetWindowRect(wParam, A_W_RECT)
@@ -66,18 +66,18 @@ Module Module1_PrintSet
     End Function
 
 
-    Public Function MsgboxCH(ByVal A As String, ByVal B As Integer) As Integer
-        Dim display As Integer
+    Public Function MsgboxCH(ByVal Prompt As String, ByVal Buttons As Integer) As Integer
+        Dim hInstance As Integer
         Dim tid As Integer
 
-        display = GetWindowLong(Form1.Handle.ToInt32, GWL_HINSTANCE)
+        hInstance = GetWindowLong(Form1.Handle.ToInt32, GWL_HINSTANCE)
 
         tid = GetCurrentThreadId()
 
-        ' The hook covers this thread only, so the MsgBox below is what reaches WinProc2.
-        hHook = SetWindowsHookEx(WH_CBT, HookProc, display, tid)
+        ' The hook covers this thread only, so the MsgBox below is what reaches CenterOnForm1.
+        hHook = SetWindowsHookEx(WH_CBT, HookProc, hInstance, tid)
 
-        MsgboxCH = MsgBox(A, B)
+        MsgboxCH = MsgBox(Prompt, Buttons)
 
     End Function
 

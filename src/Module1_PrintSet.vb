@@ -36,16 +36,9 @@ Module Module1_PrintSet
     ''' </summary>
     Function CenterOnForm1(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
         Dim WIN_CENTER As RECT, A_W_RECT As RECT
-        Dim lReturn As Integer, W_POS_X As Integer, W_POS_Y As Integer
+        Dim W_POS_X As Integer, W_POS_Y As Integer
 
-        Dim lclassName As String = Nothing
-
-        With Form1
-            Dim lwindowName1 As String = .Text
-            lReturn = FindWindow(lclassName, lwindowName1)
-            .Text = lwindowName1
-
-        End With
+        FindWindow(vbNullString, Form1.Text)
 
         ' Any other code returns 0 without moving anything, and the hook stays installed.
         If nCode <> HCBT_ACTIVATE Then Exit Function

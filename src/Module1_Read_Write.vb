@@ -32,7 +32,7 @@ Module Module1_Read_Write
         Dim i As Integer
         Dim i1 As Integer
         Dim CH As String
-        Dim ct, Rx, Tx As String
+        Dim Rx As String
         Dim CT2 As Byte
 
         ' Grid row i is memory row i + 5. Bytes 4 to 6 hold the receive frequency, bytes 9 and 10
